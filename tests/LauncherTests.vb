@@ -9,7 +9,7 @@ Public Class LauncherTests
         If engine IsNot Nothing Then
             Dim exe = IO.Directory.CreateDirectory(IO.Path.Combine(dir, "App")).FullName & "/PaponIP.exe"
             IO.File.WriteAllText(exe, engine)
-            IO.File.SetUnixFileMode(exe, &O755)
+            IO.File.SetUnixFileMode(exe, CType(&O755, IO.UnixFileMode))
         End If
         Using p = Process.Start(New ProcessStartInfo(IO.Path.Combine(dir, "PaponIPLauncher")) With {.RedirectStandardOutput = True, .RedirectStandardError = True})
             Dim err = p.StandardError.ReadToEndAsync()

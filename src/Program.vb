@@ -9,7 +9,7 @@ Imports System.Runtime.InteropServices
 ''' </summary>
 Module Program
     <DllImport("user32.dll", EntryPoint:="MessageBoxW", CharSet:=CharSet.Unicode, SetLastError:=True)>
-    Private Function MessageBoxW(p0 As IntPtr, p1 As String, p2 As String, p3 As UInteger) As Integer
+    Private Function MessageBoxW(owner As IntPtr, text As String, caption As String, type As UInteger) As Integer
     End Function
 
     <STAThread>
